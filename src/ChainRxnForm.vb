@@ -53,6 +53,10 @@ Public Class ChainRxnForm
         End If
     End Sub
 
+    Private Sub Pb_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        Me.mouseposition = e.Location
+    End Sub
+
     Private Sub Pb_MouseEnter(ByVal sender As Object, ByVal e As System.EventArgs) Handles pb.MouseEnter
         Me.mouseincontrol = True
         If Not Me.model.ReactieGestart Then
