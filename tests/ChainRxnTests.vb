@@ -38,6 +38,10 @@ Public Class ChainRxnTests
         Return o.GetType().GetField(naam, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(o)
     End Function
 
+    Private Sub ZetLevel(ByVal level As Integer)
+        GetType(ChainRxnGame).GetField("_huidiglevel", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(spel, level)
+    End Sub
+
     Private Sub Wacht(ByVal klaar As Func(Of Boolean))
         Dim eind As Date = Date.Now.AddSeconds(30)
         Do Until klaar() OrElse Date.Now > eind
@@ -83,7 +87,7 @@ Public Class ChainRxnTests
 
     <Fact>
     Public Sub Ballen_WordenZonderOverlapGeplaatst()
-        GetType(ChainRxnGame).GetField("_huidiglevel", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(spel, 12)
+        ZetLevel(12)
         spel.restart()
         Dim ballen As List(Of Bal_t) = spel.Balls.Cast(Of Bal_t).ToList()
         Assert.Equal(60, ballen.Count)
@@ -142,7 +146,7 @@ Public Class ChainRxnTests
 
     <Fact>
     Public Sub SpelEinde_NaLevel12SluitHetVenster()
-        GetType(ChainRxnGame).GetField("_huidiglevel", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(spel, 12)
+        ZetLevel(12)
         LegBallen(New Point(110, 100))
         Muis("OnMouseDown", 100, 100)
         Wacht(Function() dialogen.Count = 2)
