@@ -86,7 +86,9 @@ Public Class ChainRxnForm
     Public Sub stopSpel()
         ' This clears the screen only, and _image keeps the last frame, so the next Paint shows it
         ' again.
-        Me.pb.CreateGraphics.Clear(Color.Black)
+        Using g As Graphics = Me.pb.CreateGraphics
+            g.Clear(Color.Black)
+        End Using
         Me.Close()
     End Sub
     ''' <summary>
@@ -94,7 +96,9 @@ Public Class ChainRxnForm
     ''' dialog.
     ''' </summary>
     Public Sub toonDialoog(ByVal toestand As Integer, ByVal level As Integer)
-        Me.pb.CreateGraphics.Clear(Color.Black)
+        Using g As Graphics = Me.pb.CreateGraphics
+            g.Clear(Color.Black)
+        End Using
         If (toestand = LEVEL_FAILED) Then
             ' level is 1-based and CHN_RXN_LEVELS is 0-based, hence level - 1.
             MessageBox.Show(Me, "U hebt " & CHN_RXN_LEVELS(level - 1).Aantal_Te_Ontploffen_Ballen - Me.model.AantalOntplofteBallen & " bal(len) te weinig laten ontploffen!", "Jammer", MessageBoxButtons.OK, MessageBoxIcon.Warning)
@@ -133,8 +137,10 @@ Public Class ChainRxnForm
                 'print "+"+aantal behaalde punten
                 If explosie.Punten <> 0 Then
                     Dim s As String = "+" + formatScore(explosie.Punten.ToString)
-                    Dim m As SizeF = g.MeasureString(s, New Font("Arial", 6, FontStyle.Regular))
-                    g.DrawString(s, New Font("Arial", 8, FontStyle.Regular), Brushes.White, (explosie.X) - (m.Width / 2), (explosie.Y) - (m.Height / 2))
+                    Using lettertype As New Font("Arial", 8, FontStyle.Regular)
+                        Dim m As SizeF = g.MeasureString(s, lettertype)
+                        g.DrawString(s, lettertype, Brushes.White, (explosie.X) - (m.Width / 2), (explosie.Y) - (m.Height / 2))
+                    End Using
                 End If
             Next
 
@@ -148,7 +154,9 @@ Public Class ChainRxnForm
             End If
 
             'print score
-            g.DrawString("Score: " & formatScore(Me.model.LevelScore.ToString), New Font("Arial", 12, FontStyle.Regular), Brushes.White, 5, Me.pb.ClientSize.Height - 20)
+            Using lettertype As New Font("Arial", 12, FontStyle.Regular)
+                g.DrawString("Score: " & formatScore(Me.model.LevelScore.ToString), lettertype, Brushes.White, 5, Me.pb.ClientSize.Height - 20)
+            End Using
 
             g.Dispose()
         End Using
