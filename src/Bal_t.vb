@@ -8,7 +8,6 @@ Public Class Bal_t
     Private _kleur As Color
 
     Public Sub New(ByVal x As Single, ByVal y As Single, ByVal vx As Single, ByVal vy As Single, ByVal kleur As Color)
-        Dim rnd As New Random
         Me._x = x
         Me._y = y
         Me._vx = vx

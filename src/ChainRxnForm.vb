@@ -21,7 +21,6 @@ Public Class ChainRxnForm
 
         ' Voeg alle initialisaties toe na de InitializeComponent() aanroep.
         Me.model = New ChainRxnGame(Me)
-        Me.model = Me.model
         Me.pb.ClientSize = New Size(MAX_X, MAX_Y)
         Me.Text = "ChainRxn"
         Me.DoubleBuffered = True
@@ -32,7 +31,6 @@ Public Class ChainRxnForm
         Me.pb.Location = New Point(50, 50)
         Me.pb.BackColor = Color.Black
         Me.BackColor = Color.White
-        Me.DoubleBuffered = True
         ' The bitmap matches pb's client area, MAX_X by MAX_Y, and it must be created after that
         ' size is set.
         Me._image = New Bitmap(Me.pb.ClientSize.Width, Me.pb.ClientSize.Height)

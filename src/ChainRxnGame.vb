@@ -253,7 +253,6 @@ Public Class ChainRxnGame
         _reactiegestart = False
         _reactiegestopt = False
         _timer1.Interval = 30
-        _timer1.Start()
 
         _explosions = New List(Of Explosion)()
         _Balls = New ArrayList()
