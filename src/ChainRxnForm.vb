@@ -28,7 +28,7 @@ Public Class ChainRxnForm
         ' The field gets a TUSSENRUIMTE margin on each side, so 500+2*50 by 400+2*50 gives a 600
         ' by 500 client area.
         Me.ClientSize = New System.Drawing.Size(pb.Size.Width + 2 * TUSSENRUIMTE, pb.Size.Height + 2 * TUSSENRUIMTE)
-        Me.pb.Location = New Point(50, 50)
+        Me.pb.Location = New Point(TUSSENRUIMTE, TUSSENRUIMTE)
         Me.pb.BackColor = Color.Black
         Me.BackColor = Color.White
         ' The bitmap matches pb's client area, MAX_X by MAX_Y, and it must be created after that
