@@ -118,8 +118,8 @@ Public Class ChainRxnForm
             g.FillRectangle(Brushes.Black, 0, 0, pb.Width, pb.Height)
             'teken ballen
             Dim ballen As ArrayList = Me.model.Balls
-            For y As Integer = 0 To ballen.Count - 1
-                Dim bal As Bal_t = ballen(y)
+            For i As Integer = 0 To ballen.Count - 1
+                Dim bal As Bal_t = ballen(i)
                 Using brush As New SolidBrush(bal.Kleur)
                     ' FillEllipse takes the top-left corner, so the radius is subtracted to centre
                     ' the ball on X,Y.

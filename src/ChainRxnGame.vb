@@ -55,11 +55,11 @@ Public Class ChainRxnGame
         Do While i <= ChainRxnConstants.CHN_RXN_LEVELS(_huidiglevel - 1).AantalBallen - 1
             Randomize()
 
-            Dim _Angle As Single
-            _Angle = Math.PI * 30 / random.Next(3, 27)
+            Dim angle As Single
+            angle = Math.PI * 30 / random.Next(3, 27)
             ' Next's upper bound is exclusive, so the speed factor is 2 or 3 and each colour
             ' channel is 128 to 254.
-            bal = New Bal_t(random.Next(10, 480), random.Next(10, 380), random.Next(2, 4) * Math.Cos(_Angle), random.Next(2, 4) * Math.Sin(_Angle), Color.FromArgb(128 + random.Next(0, 127), 128 + random.Next(0, 127), 128 + random.Next(0, 127)))
+            bal = New Bal_t(random.Next(10, 480), random.Next(10, 380), random.Next(2, 4) * Math.Cos(angle), random.Next(2, 4) * Math.Sin(angle), Color.FromArgb(128 + random.Next(0, 127), 128 + random.Next(0, 127), 128 + random.Next(0, 127)))
 
             Dim j As Integer = 0
 
@@ -108,8 +108,8 @@ Public Class ChainRxnGame
             End If
         Next
 
-        For Each explosie1 As Explosion In toBeDeleted
-            _explosions.Remove(explosie1)
+        For Each explosie As Explosion In toBeDeleted
+            _explosions.Remove(explosie)
         Next
 
         ' The reaction is over only once it has started and every explosion has faded.
@@ -199,7 +199,7 @@ Public Class ChainRxnGame
         Dim nieuweExplosies As List(Of Explosion) = New List(Of Explosion)
         Dim deleReeksVanBalletje As List(Of Bal_t) = New List(Of Bal_t)
 
-        Dim _nieuweExplosie As Explosion
+        Dim nieuweExplosie As Explosion
 
         For i As Integer = 0 To _Balls.Count - 1
             Dim bal As Bal_t = _Balls(i)
@@ -210,10 +210,10 @@ Public Class ChainRxnGame
                     deleReeksVanBalletje.Add(bal)
                     ' A depth-n hit makes a depth n+1 explosion, e.g. a ball hit by the click
                     ' blast scores 100 and the next link 800.
-                    _nieuweExplosie = New Explosion(bal.X, bal.Y, Color.FromArgb(100, bal.Kleur), explosie.Multiplicator + 1)
+                    nieuweExplosie = New Explosion(bal.X, bal.Y, Color.FromArgb(100, bal.Kleur), explosie.Multiplicator + 1)
 
-                    If Not nieuweExplosies.Contains(_nieuweExplosie) Then
-                        nieuweExplosies.Add(_nieuweExplosie)
+                    If Not nieuweExplosies.Contains(nieuweExplosie) Then
+                        nieuweExplosies.Add(nieuweExplosie)
                     End If
 
                 End If
