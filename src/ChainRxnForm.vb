@@ -10,7 +10,7 @@ Public Class ChainRxnForm
     ''' This is the aim point in pb coordinates, and updateGUI draws it as a circle until the
     ''' reaction starts.
     ''' </summary>
-    Private mouseposition As Point
+    Private mouselocation As Point
     Private mouseincontrol As Boolean
     Private _image As Bitmap
 
@@ -52,7 +52,7 @@ Public Class ChainRxnForm
     End Sub
 
     Private Sub Pb_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
-        Me.mouseposition = e.Location
+        Me.mouselocation = e.Location
     End Sub
 
     Private Sub Pb_MouseEnter(ByVal sender As Object, ByVal e As System.EventArgs) Handles pb.MouseEnter
@@ -147,7 +147,7 @@ Public Class ChainRxnForm
                 ' Alpha 220 out of 255 makes the aim circle slightly see-through.
                 Using brush As New SolidBrush(Color.FromArgb(220, Color.White))
                     ' This is a 40 pixel circle centred on the cursor.
-                    g.FillEllipse(brush, mouseposition.X - 20, mouseposition.Y - 20, 40, 40)
+                    g.FillEllipse(brush, mouselocation.X - 20, mouselocation.Y - 20, 40, 40)
                 End Using
             End If
 
